@@ -53,7 +53,7 @@ Public Class Plugin
         AM.RemoveButton(AM.ActNames(enumNames.ContactDetailToolBar), "link_to_act_contact")
         AM.RemoveButton(AM.ActNames(enumNames.CompanyDetailToolBar), "link_to_act_company")
         AM.RemoveButton(AM.ActNames(enumNames.GroupDetailToolBar), "link_to_act_group")
-        AM.RemoveButton(AM.ActNames(enumNames.OpportunityToolBar), "link_to_act_opportunity")
+        AM.RemoveButton(AM.ActNames(enumNames.OpportunityDetailToolBar), "link_to_act_opportunity")
 
     End Sub
 
