@@ -8,6 +8,6 @@ export MONO_IOMAP=all
 export TEMP="${TEMP:-$(mktemp -d)}"
 cd build
 status=0
-xvfb-run -a mono xunit.console.exe LinkToACT.Tests.dll -noshadow -parallel none -xml results.xml || status=$?
+timeout 900 xvfb-run -a mono xunit.console.exe LinkToACT.Tests.dll -noshadow -parallel none -xml results.xml || status=$?
 python3 -c 'import sys, xml.etree.ElementTree as E; a = E.parse(sys.argv[1]).getroot().find("assembly"); print(a.get("passed"), "passed,", int(a.get("failed")) + int(a.get("errors")), "failed")' results.xml
 exit $status

@@ -71,9 +71,9 @@ Public Class CheckListener
     Private Sub Check()
         Try
             Dim mAr(0) As Guid
-            Dim Demo As Boolean = False
             For Each el As String In IO.Directory.GetFiles(Environment.GetEnvironmentVariable("TEMP"), "linktoact_" & Environment.UserName.Replace(":", "").Replace(".", "").Replace("!", "").Replace(">", "").Replace("<", "").Replace("|", "").Replace("?", "") & "*.lti")
                 Try
+                    Dim Demo As Boolean = False
                     Dim fi As New System.IO.FileInfo(el)
                     ' Leaves the four-character type tag, 32 hex digits and ".lti". The second
                     ' line drops the four-character extension.

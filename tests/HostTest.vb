@@ -113,10 +113,22 @@ Public MustInherit Class HostTest
         Return p.ExitCode
     End Function
 
-    ''' <summary>Waits while the listener polls, closing any message box; returns its text or Nothing.</summary>
-    Protected Shared Function PollMessage(ByVal handled As Func(Of Boolean)) As String
-        Dim text As String = Nothing
-        WithModal(Sub() WaitFor(Function() text IsNot Nothing OrElse handled()), Sub(box) text = MessageText(box))
-        Return text
+    ''' <summary>
+    ''' Pumps while the listener polls, closing each message box it shows, until the condition holds
+    ''' (by default: no link file is left); returns the boxes' texts.
+    ''' </summary>
+    Protected Function PollMessages(Optional ByVal handled As Func(Of Boolean) = Nothing) As List(Of String)
+        Dim texts As New List(Of String)
+        Dim t As New Timer With {.Interval = 100}
+        AddHandler t.Tick, Sub()
+                               For Each box As Form In Application.OpenForms.Cast(Of Form).Where(Function(f) f.Visible AndAlso f.GetType.Name = "MessageBoxForm").ToList
+                                   texts.Add(MessageText(box))
+                                   box.Close()
+                               Next
+                           End Sub
+        t.Start()
+        WaitFor(If(handled, Function() IO.Directory.GetFiles(Temp, LinkPrefix & "*").Length = 0))
+        t.Stop()
+        Return texts
     End Function
 End Class

@@ -81,6 +81,7 @@ Public Class JobTests
 
     <Fact> Public Sub ShortcutIcon_SavesAnEmptyFileUnderTheProposedName()
         Dim folder As String = IO.Path.Combine(Temp, "shortcuts")
+        If IO.Directory.Exists(folder) Then IO.Directory.Delete(folder, True)
         IO.Directory.CreateDirectory(folder)
         Dim proposed As String = Nothing
         Start()
