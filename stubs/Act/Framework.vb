@@ -70,9 +70,24 @@ Namespace Data
     End Class
 End Namespace
 
+Namespace Framework
+    Public MustInherit Class Record
+        Public Property ID As Guid
+    End Class
+
+    ''' <summary>The records of one type. Find gives those with the IDs, in the records' order.</summary>
+    Public MustInherit Class RecordManager(Of T As Record)
+        Public ReadOnly All As New List(Of T)
+
+        Protected Function Find(ByVal ids() As Guid) As List(Of T)
+            Return All.FindAll(Function(r) Array.IndexOf(ids, r.ID) >= 0)
+        End Function
+    End Class
+End Namespace
+
 Namespace Framework.Contacts
     Public Class Contact
-        Public Property ID As Guid
+        Inherits Record
         Public Property FullName As String
         ''' <summary>The name of the contact's company.</summary>
         Public Property Company As String
@@ -86,17 +101,16 @@ Namespace Framework.Contacts
     End Class
 
     Public Class ContactManager
-        Public ReadOnly All As New List(Of Contact)
-
+        Inherits RecordManager(Of Contact)
         Public Function GetContactsByID(ByVal sortCriteria As Object, ByVal ids() As Guid) As ContactList
-            Return New ContactList(All.FindAll(Function(r) Array.IndexOf(ids, r.ID) >= 0))
+            Return New ContactList(Find(ids))
         End Function
     End Class
 End Namespace
 
 Namespace Framework.Companies
     Public Class Company
-        Public Property ID As Guid
+        Inherits Record
         Public Property Name As String
     End Class
 
@@ -108,17 +122,16 @@ Namespace Framework.Companies
     End Class
 
     Public Class CompanyManager
-        Public ReadOnly All As New List(Of Company)
-
+        Inherits RecordManager(Of Company)
         Public Function GetCompaniesByID(ByVal sortCriteria As Object, ByVal ids() As Guid) As CompanyList
-            Return New CompanyList(All.FindAll(Function(r) Array.IndexOf(ids, r.ID) >= 0))
+            Return New CompanyList(Find(ids))
         End Function
     End Class
 End Namespace
 
 Namespace Framework.Groups
     Public Class Group
-        Public Property ID As Guid
+        Inherits Record
         Public Property Name As String
     End Class
 
@@ -130,17 +143,16 @@ Namespace Framework.Groups
     End Class
 
     Public Class GroupManager
-        Public ReadOnly All As New List(Of Group)
-
+        Inherits RecordManager(Of Group)
         Public Function GetGroupsByID(ByVal sortCriteria As Object, ByVal ids() As Guid) As GroupList
-            Return New GroupList(All.FindAll(Function(r) Array.IndexOf(ids, r.ID) >= 0))
+            Return New GroupList(Find(ids))
         End Function
     End Class
 End Namespace
 
 Namespace Framework.Opportunities
     Public Class Opportunity
-        Public Property ID As Guid
+        Inherits Record
         Public Property Name As String
     End Class
 
@@ -152,11 +164,10 @@ Namespace Framework.Opportunities
     End Class
 
     Public Class OpportunityManager
-        Public ReadOnly All As New List(Of Opportunity)
-
+        Inherits RecordManager(Of Opportunity)
         ''' <summary>Takes the IDs first, unlike the other lookups.</summary>
         Public Function GetOpportunities(ByVal ids() As Guid, ByVal sortCriteria As Object) As OpportunityList
-            Return New OpportunityList(All.FindAll(Function(r) Array.IndexOf(ids, r.ID) >= 0))
+            Return New OpportunityList(Find(ids))
         End Function
     End Class
 End Namespace

@@ -30,43 +30,36 @@ Namespace UI
         End Sub
     End Class
 
+    ''' <summary>Showing a record makes it the current one of its type.</summary>
+    Public MustInherit Class UIManager
+        Friend App As ActApplication
+    End Class
+
     Public Class ContactUIManager
-        Private ReadOnly _app As ActApplication
-        Friend Sub New(ByVal app As ActApplication)
-            _app = app
-        End Sub
+        Inherits UIManager
         Public Sub ShowContact(ByVal contact As Contact)
-            _app.ShowRecord(contact)
+            App.ShowRecord(contact)
         End Sub
     End Class
 
     Public Class CompanyUIManager
-        Private ReadOnly _app As ActApplication
-        Friend Sub New(ByVal app As ActApplication)
-            _app = app
-        End Sub
+        Inherits UIManager
         Public Sub ShowCompany(ByVal company As Company)
-            _app.ShowRecord(company)
+            App.ShowRecord(company)
         End Sub
     End Class
 
     Public Class GroupUIManager
-        Private ReadOnly _app As ActApplication
-        Friend Sub New(ByVal app As ActApplication)
-            _app = app
-        End Sub
+        Inherits UIManager
         Public Sub ShowGroup(ByVal group As Group)
-            _app.ShowRecord(group)
+            App.ShowRecord(group)
         End Sub
     End Class
 
     Public Class OpportunityUIManager
-        Private ReadOnly _app As ActApplication
-        Friend Sub New(ByVal app As ActApplication)
-            _app = app
-        End Sub
+        Inherits UIManager
         Public Sub ShowOpportunity(ByVal opportunity As Opportunity)
-            _app.ShowRecord(opportunity)
+            App.ShowRecord(opportunity)
         End Sub
     End Class
 
@@ -82,10 +75,10 @@ Namespace UI
         Public ReadOnly Property ApplicationState As New ActApplicationState
         Public ReadOnly Property Explorer As New Core.Explorer
         Public ReadOnly Property CurrentView As ActView
-        Public ReadOnly Property UIContactManager As ContactUIManager
-        Public ReadOnly Property UICompanyManager As CompanyUIManager
-        Public ReadOnly Property UIGroupManager As GroupUIManager
-        Public ReadOnly Property UIOpportunityManager As OpportunityUIManager
+        Public ReadOnly Property UIContactManager As New ContactUIManager With {.App = Me}
+        Public ReadOnly Property UICompanyManager As New CompanyUIManager With {.App = Me}
+        Public ReadOnly Property UIGroupManager As New GroupUIManager With {.App = Me}
+        Public ReadOnly Property UIOpportunityManager As New OpportunityUIManager With {.App = Me}
         ''' <summary>The plug-ins that LoadPlugIns created.</summary>
         Public ReadOnly Property PlugIns As New List(Of IPlugin)
         Public ReadOnly Property LoggedOn As Boolean
@@ -98,10 +91,6 @@ Namespace UI
 
         Public Sub New()
             CurrentView = New ActView(Me)
-            UIContactManager = New ContactUIManager(Me)
-            UICompanyManager = New CompanyUIManager(Me)
-            UIGroupManager = New GroupUIManager(Me)
-            UIOpportunityManager = New OpportunityUIManager(Me)
             Text = "CRM host stand-in"
             Size = New Size(900, 500)
             KeyPreview = True
