@@ -106,12 +106,14 @@ Public Class JobTests
         Assert.True(IO.File.Exists(IO.Path.Combine(Temp, LinkPrefix & "con" & AnnaId & ".lti")))
     End Sub
 
-    <Fact> Public Sub OpenedLink_ShowsTheRecordInTheHost()
+    <Fact> Public Sub OpenedLinkOrShortcut_ShowsTheRecordInTheHost()
         Start()
-        Dim file As String = IO.Path.Combine(Temp, LinkPrefix & "con" & EvaId & ".lti")
-        Assert.Equal(0, RunHandler("linktoact://con" & EvaId))
-        Assert.True(WaitFor(Function() Not IO.File.Exists(file)))
+        Assert.Equal(0, RunHandler("linktoact://con" & EvaId & "/"))
+        Assert.True(WaitFor(Function() IO.Directory.GetFiles(Temp, LinkPrefix & "*").Length = 0))
         Assert.Equal("Eva Ernst", App.ApplicationState.CurrentContact.FullName)
+        Assert.Equal(0, RunHandler(IO.Path.Combine(Temp, "Order Team_grp11112222333344445555666677778888.lta")))
+        Assert.True(WaitFor(Function() IO.Directory.GetFiles(Temp, LinkPrefix & "*").Length = 0))
+        Assert.Equal("Order Team", App.ApplicationState.CurrentGroup.Name)
     End Sub
 
     <Fact> Public Sub LogOff_RemovesTheButtonsAndStopsPolling()

@@ -103,7 +103,7 @@ Public Class RuleTests
         Start()
         WithDialog("Contact Detail Toolbar", "link_to_act_contact", Sub(d) Assert.Equal("Link to ACT! 1.04 - (DEMO)", d.Text))
         App.Close()
-        IO.File.WriteAllText(licence, "<license><name1>NFR Partner</name1><name2></name2><name3></name3><regkey>0000-3A000-00-0000</regkey></license>")
+        IO.File.WriteAllText(licence, "<license><name1>NFR Partner</name1><name2></name2><name3></name3><regkey>invalid</regkey></license>")
         Start()
         WithDialog("Contact Detail Toolbar", "link_to_act_contact",
                    Sub(d)
