@@ -117,6 +117,10 @@ Public MustInherit Class HostTest
     ''' Pumps while the listener polls, closing each message box it shows, until the condition holds
     ''' (by default: no link file is left); returns the boxes' texts.
     ''' </summary>
+    Protected Shared Function NoLinkFileLeft() As Boolean
+        Return IO.Directory.GetFiles(Temp, LinkPrefix & "*").Length = 0
+    End Function
+
     Protected Function PollMessages(Optional ByVal handled As Func(Of Boolean) = Nothing) As List(Of String)
         Dim texts As New List(Of String)
         Dim t As New Timer With {.Interval = 100}
@@ -127,7 +131,7 @@ Public MustInherit Class HostTest
                                Next
                            End Sub
         t.Start()
-        WaitFor(If(handled, Function() IO.Directory.GetFiles(Temp, LinkPrefix & "*").Length = 0))
+        WaitFor(If(handled, AddressOf NoLinkFileLeft))
         t.Stop()
         Return texts
     End Function

@@ -109,10 +109,10 @@ Public Class JobTests
     <Fact> Public Sub OpenedLinkOrShortcut_ShowsTheRecordInTheHost()
         Start()
         Assert.Equal(0, RunHandler("linktoact://con" & EvaId & "/"))
-        Assert.True(WaitFor(Function() IO.Directory.GetFiles(Temp, LinkPrefix & "*").Length = 0))
+        Assert.True(WaitFor(AddressOf NoLinkFileLeft))
         Assert.Equal("Eva Ernst", App.ApplicationState.CurrentContact.FullName)
         Assert.Equal(0, RunHandler(IO.Path.Combine(Temp, "Order Team_grp11112222333344445555666677778888.lta")))
-        Assert.True(WaitFor(Function() IO.Directory.GetFiles(Temp, LinkPrefix & "*").Length = 0))
+        Assert.True(WaitFor(AddressOf NoLinkFileLeft))
         Assert.Equal("Order Team", App.ApplicationState.CurrentGroup.Name)
     End Sub
 

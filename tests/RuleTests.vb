@@ -76,7 +76,7 @@ Public Class RuleTests
         Start()
         RunHandler("linktoact://opp00000000000000000000000000000001")
         Assert.Equal({"Opportunity does not exist in this database."}, PollMessages())
-        Assert.Empty(IO.Directory.GetFiles(Temp, LinkPrefix & "*"))
+        Assert.True(NoLinkFileLeft())
     End Sub
 
     <Fact> Public Sub LinkFiles_ThatDoNotParseStayAndUnknownTagsAreDeleted()
