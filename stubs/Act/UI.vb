@@ -227,9 +227,12 @@ Namespace UI
             MyBase.OnDeactivate(e)
         End Sub
 
-        ''' <summary>Ctrl+F5 refreshes the view.</summary>
+        ''' <summary>
+        ''' Ctrl+F5 refreshes the view. Mono's SendKeys sends F5's key code, 116, as the character
+        ''' "t", so a plug-in's SendKeys "^{F5}" arrives as Ctrl+T; that refreshes too.
+        ''' </summary>
         Protected Overrides Sub OnKeyDown(ByVal e As KeyEventArgs)
-            If e.KeyData = (Keys.Control Or Keys.F5) Then CurrentView.RefreshView()
+            If e.KeyData = (Keys.Control Or Keys.F5) OrElse e.KeyData = (Keys.Control Or Keys.T) Then CurrentView.RefreshView()
             MyBase.OnKeyDown(e)
         End Sub
 
