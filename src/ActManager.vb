@@ -212,7 +212,7 @@ Public Class ActManager
                     AL.Add("Firmenliste Toolbar") 'German
                     AL.Add("Company List Toolbar") 'US
                     AL.Add("Knoppenbalk Bedrijvenlijst") 'Dutch
-                    AL.Add("Barra de herramientas Detalles de empresa") 'Spanish
+                    AL.Add("Barra de herramientas Lista de empresas") 'Spanish
                     AL.Add("Barre d'outils liste des Sociétés") ' French
                     Return GetCommandBar(AL)
                 Case enumNames.OpportunityToolBar
@@ -516,10 +516,12 @@ End Class
 Public Class Config
     Private AM As ActManager
     Private INIFile As String
+    Private SharedINIFile As String
 
     Public Sub New(ByVal ActManager As ActManager, ByVal IniFileName As String)
         AM = ActManager
         INIFile = IniFileName
+        SharedINIFile = IniFileName
 
     End Sub
 
@@ -527,16 +529,16 @@ Public Class Config
     ''' <summary>
     ''' Drops the last four characters (".ini") and appends the database name. For example,
     ''' LinkToACT.ini with database Sales gives LinkToACT_Sales.ini. It switches only if that file
-    ''' exists; otherwise the shared file stays in use.
+    ''' exists; otherwise the shared file is used. Each call starts from the shared file's name.
     ''' </summary>
     Private Sub ReMap()
         Try
-            Dim T As String = INIFile.Substring(0, INIFile.Length - 4)
-            ' INIFile keeps any remapped name, so a later call builds on it. LinkToACT_Sales.ini
-            ' with database Other gives LinkToACT_Sales_Other.ini.
+            Dim T As String = SharedINIFile.Substring(0, SharedINIFile.Length - 4)
             T &= "_" & AM.AppFramework.CurrentDatabase & ".ini"
             If System.IO.File.Exists(T) Then
                 INIFile = T
+            Else
+                INIFile = SharedINIFile
             End If
         Catch ex As Exception
         End Try

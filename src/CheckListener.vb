@@ -86,12 +86,17 @@ Public Class CheckListener
                     ' folder.
                     Dim sT As String = FN.Substring(4, 8) & "-" & FN.Substring(12, 4) & "-" & FN.Substring(16, 4) & "-" & FN.Substring(20, 4) & "-" & FN.Substring(24, 12)
                     mAr(0) = New System.Guid(sT)
+                    ' Runs before any lookup, including missing records and demo refusals, so each
+                    ' link file triggers at most one action. A file that can't be deleted yet, e.g.
+                    ' still held by its writer, throws here and is handled at a later poll.
+                    System.IO.File.Delete(el)
+                    fi.Delete()
                     ' Brings the application forward as soon as a file parses, before any lookup
                     ' or message box.
                     ShowACT()
 
-                    ' A type tag matching no case opens nothing, but the file is still deleted
-                    ' below.
+                    ' A type tag matching no case opens nothing, but the file is already deleted
+                    ' above.
                     Select Case FN.Substring(0, 4)
                         Case "_con"
                             Dim C As Act.Framework.Contacts.Contact = AM.GetContactByID(mAr(0))
@@ -203,11 +208,6 @@ Public Class CheckListener
                                 End If
                             End If
                     End Select
-
-                    ' Runs after every handled file, including missing records and demo refusals,
-                    ' so each link file triggers at most one action.
-                    System.IO.File.Delete(el)
-                    fi.Delete()
                 Catch ex As Exception
                     ' Ignore
                 End Try

@@ -291,7 +291,7 @@ Public Class formMain
     Private Function ReplaceShortcut(ByVal X As String) As String
         ' Removing every dot leaves ".lta" as the only extension in the file name. The other
         ' removed characters are ones Windows file names cannot hold.
-        X = X.Replace("<", "").Replace(">", "").Replace("?", "").Replace(".", "").Replace("!", "").Replace(":", "").Replace("\", "").Replace("/", "").Replace("*", "")
+        X = X.Replace("<", "").Replace(">", "").Replace("?", "").Replace(".", "").Replace("!", "").Replace(":", "").Replace("\", "").Replace("/", "").Replace("*", "").Replace("""", "").Replace("|", "")
         Return X
     End Function
 

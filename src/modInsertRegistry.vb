@@ -14,6 +14,7 @@ Public Module modInsertRegistry
             rKey = Registry.ClassesRoot.OpenSubKey(".lta")
             If Not (rKey Is Nothing) Then
                 Installed = True
+                rKey.Close()
             End If
         Catch ex As Exception
             ' no problem
@@ -42,7 +43,7 @@ Public Module modInsertRegistry
                 If rKey.GetValue("") = """" & Command & """" & " ""%1""" Then
                     Installed = True
                 End If
-
+                rKey.Close()
             End If
         Catch ex As Exception
             ' no problem
@@ -52,6 +53,7 @@ Public Module modInsertRegistry
             Try
                 rKey = Registry.ClassesRoot.OpenSubKey(ID)
                 If Not (rKey Is Nothing) Then
+                    rKey.Close()
                     Registry.ClassesRoot.DeleteSubKeyTree(ID)
                 End If
             Catch ex As Exception
@@ -62,10 +64,9 @@ Public Module modInsertRegistry
                 rKeyRoot = Registry.ClassesRoot.CreateSubKey(ID)
                 rKeyRoot.SetValue("", "URL: " & ID & " Protocol")
                 rKeyRoot.SetValue("URL Protocol", "")
-                newrKey = rKeyRoot.CreateSubKey("shell")
-                newrKey = newrKey.CreateSubKey("open")
-                newrKey = newrKey.CreateSubKey("command")
+                newrKey = rKeyRoot.CreateSubKey("shell\open\command")
                 newrKey.SetValue("", """" & Command & """" & " ""%1""")
+                newrKey.Close()
                 rKeyRoot.Close()
             Catch ex As Exception
                 ' couldn't insert key

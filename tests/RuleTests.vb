@@ -128,5 +128,11 @@ Public Class RuleTests
                    End Sub)
         Assert.Contains("HLContactCompany=0", IO.File.ReadAllText(salesIni))
         Assert.False(IO.File.Exists(IO.Path.Combine(PlugInsFolder, "LinkToACT.ini")))
+        ' Another database without a file of its own goes back to the shared file.
+        IO.File.Copy(SampleDb, IO.Path.Combine(folder, "Other.db"), True)
+        App.LogOff()
+        App.Open(IO.Path.Combine(folder, "Other.db"))
+        App.LogOn()
+        WithDialog("Contact Detail Toolbar", "link_to_act_contact", Sub(d) Assert.Equal("Anna Adams [Acme Tools Inc]_con" & AnnaId & ".lta", Field(d, "txtShortcut")))
     End Sub
 End Class
