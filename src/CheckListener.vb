@@ -104,9 +104,9 @@ Public Class CheckListener
                             ' is deleted as usual.
                             If C Is Nothing Then
                                 If AM.GetLanguage = enumActVersion.German Then
-                                    MsgBox("Kontakt existiert nicht in dieser Datenbank.", 64 + vbOKOnly, "Link to ACT!")
+                                    MsgBox("Kontakt existiert nicht in dieser Datenbank.", vbInformation + vbOKOnly, "Link to ACT!")
                                 Else
-                                    MsgBox("Contact does not exist in this database.", 64 + vbOKOnly, "Link to ACT!")
+                                    MsgBox("Contact does not exist in this database.", vbInformation + vbOKOnly, "Link to ACT!")
                                 End If
                             Else
                                 ' Unlicensed copies open only records whose name starts with A, E,
@@ -123,9 +123,9 @@ Public Class CheckListener
                                     ShowACT()
                                 Else
                                     If AM.GetLanguage = enumActVersion.German Then
-                                        MsgBox("DEMO Version verlinkt nur Datensätze die mit A, E, I, O oder U beginnen.", 64 + vbOKOnly, "Link to ACT!")
+                                        MsgBox("DEMO Version verlinkt nur Datensätze die mit A, E, I, O oder U beginnen.", vbInformation + vbOKOnly, "Link to ACT!")
                                     Else
-                                        MsgBox("DEMO version only links to records which starts with A, E, I, O or U.", 64 + vbOKOnly, "Link to ACT!")
+                                        MsgBox("DEMO version only links to records which starts with A, E, I, O or U.", vbInformation + vbOKOnly, "Link to ACT!")
                                     End If
                                 End If
                             End If
@@ -133,9 +133,9 @@ Public Class CheckListener
                             Dim C As Act.Framework.Companies.Company = AM.GetCompanyByID(mAr(0))
                             If C Is Nothing Then
                                 If AM.GetLanguage = enumActVersion.German Then
-                                    MsgBox("Firma existiert nicht in dieser Datenbank.", 64 + vbOKOnly, "Link to ACT!")
+                                    MsgBox("Firma existiert nicht in dieser Datenbank.", vbInformation + vbOKOnly, "Link to ACT!")
                                 Else
-                                    MsgBox("Company does not exist in this database.", 64 + vbOKOnly, "Link to ACT!")
+                                    MsgBox("Company does not exist in this database.", vbInformation + vbOKOnly, "Link to ACT!")
                                 End If
                             Else
                                 If AM.gLicenser.Licensed = False Then
@@ -149,9 +149,9 @@ Public Class CheckListener
                                     ShowACT()
                                 Else
                                     If AM.GetLanguage = enumActVersion.German Then
-                                        MsgBox("DEMO Version verlinkt nur Datensätze die mit A, E, I, O oder U beginnen.", 64 + vbOKOnly, "Link to ACT!")
+                                        MsgBox("DEMO Version verlinkt nur Datensätze die mit A, E, I, O oder U beginnen.", vbInformation + vbOKOnly, "Link to ACT!")
                                     Else
-                                        MsgBox("DEMO version only links to records which starts with A, E, I, O or U.", 64 + vbOKOnly, "Link to ACT!")
+                                        MsgBox("DEMO version only links to records which starts with A, E, I, O or U.", vbInformation + vbOKOnly, "Link to ACT!")
                                     End If
                                 End If
                             End If
@@ -159,9 +159,9 @@ Public Class CheckListener
                             Dim G As Act.Framework.Groups.Group = AM.GetGroupByID(mAr(0))
                             If G Is Nothing Then
                                 If AM.GetLanguage = enumActVersion.German Then
-                                    MsgBox("Gruppe existiert nicht in dieser Datenbank.", 64 + vbOKOnly, "Link to ACT!")
+                                    MsgBox("Gruppe existiert nicht in dieser Datenbank.", vbInformation + vbOKOnly, "Link to ACT!")
                                 Else
-                                    MsgBox("Group does not exist in this database.", 64 + vbOKOnly, "Link to ACT!")
+                                    MsgBox("Group does not exist in this database.", vbInformation + vbOKOnly, "Link to ACT!")
                                 End If
                             Else
                                 If AM.gLicenser.Licensed = False Then
@@ -175,9 +175,9 @@ Public Class CheckListener
                                     ShowACT()
                                 Else
                                     If AM.GetLanguage = enumActVersion.German Then
-                                        MsgBox("DEMO Version verlinkt nur Datensätze die mit A, E, I, O oder U beginnen.", 64 + vbOKOnly, "Link to ACT!")
+                                        MsgBox("DEMO Version verlinkt nur Datensätze die mit A, E, I, O oder U beginnen.", vbInformation + vbOKOnly, "Link to ACT!")
                                     Else
-                                        MsgBox("DEMO version only links to records which starts with A, E, I, O or U.", 64 + vbOKOnly, "Link to ACT!")
+                                        MsgBox("DEMO version only links to records which starts with A, E, I, O or U.", vbInformation + vbOKOnly, "Link to ACT!")
                                     End If
                                 End If
                             End If
@@ -185,9 +185,9 @@ Public Class CheckListener
                             Dim O As Act.Framework.Opportunities.Opportunity = AM.GetOpportunityByID(mAr(0))
                             If O Is Nothing Then
                                 If AM.GetLanguage = enumActVersion.German Then
-                                    MsgBox("VK existiert nicht in dieser Datenbank.", 64 + vbOKOnly, "Link to ACT!")
+                                    MsgBox("VK existiert nicht in dieser Datenbank.", vbInformation + vbOKOnly, "Link to ACT!")
                                 Else
-                                    MsgBox("Opportunity does not exist in this database.", 64 + vbOKOnly, "Link to ACT!")
+                                    MsgBox("Opportunity does not exist in this database.", vbInformation + vbOKOnly, "Link to ACT!")
                                 End If
                             Else
                                 If AM.gLicenser.Licensed = False Then
@@ -201,9 +201,9 @@ Public Class CheckListener
                                     ShowACT()
                                 Else
                                     If AM.GetLanguage = enumActVersion.German Then
-                                        MsgBox("DEMO Version verlinkt nur Datensätze die mit A, E, I, O oder U beginnen.", 64 + vbOKOnly, "Link to ACT!")
+                                        MsgBox("DEMO Version verlinkt nur Datensätze die mit A, E, I, O oder U beginnen.", vbInformation + vbOKOnly, "Link to ACT!")
                                     Else
-                                        MsgBox("DEMO version only links to records which starts with A, E, I, O or U.", 64 + vbOKOnly, "Link to ACT!")
+                                        MsgBox("DEMO version only links to records which starts with A, E, I, O or U.", vbInformation + vbOKOnly, "Link to ACT!")
                                     End If
                                 End If
                             End If
