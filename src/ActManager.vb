@@ -418,8 +418,7 @@ Public Class ActManager
         End Try
     End Sub
     Public Function GetIconFromRessource(ByVal IconName As String) As System.Drawing.Icon
-        Dim I As System.Drawing.Icon = New System.Drawing.Icon(GetFromRessource(IconName))
-        Return I
+        Return New System.Drawing.Icon(GetFromRessource(IconName))
     End Function
     Public Function GetImageFromRessource(ByVal ImageName As String) As System.Drawing.Image
         Return System.Drawing.Image.FromStream(GetFromRessource(ImageName))
@@ -595,9 +594,7 @@ Public Class Config
     ''' Returns the Win32 result: nonzero on success, zero on failure.
     ''' </summary>
     Public Function IniWriteString(ByVal Sektion As String, ByVal Titel As String, ByVal Inhalt As String, ByVal Datei As String) As Integer
-        Dim K As Integer
-        K = WritePrivateProfileString(Sektion, Titel, Inhalt, Datei)
-        IniWriteString = K
+        IniWriteString = WritePrivateProfileString(Sektion, Titel, Inhalt, Datei)
     End Function
 #End Region
 #End Region

@@ -101,10 +101,8 @@ Public Class formMain
 
 
     Private Function GetLink() As String
-        Dim s As String
         Dim X As String = ""
 
-        s = ""
         X = "linktoact://"
 
         If ET = enumActElementType.Contacts Then
