@@ -600,7 +600,7 @@ Public Class Config
 #End Region
 End Class
 
-#Region "overflow Licence"
+#Region "Licence"
 Public Structure LicKeyData   ' Daten aus Lizenzkey
     Dim Name1 As String
     Dim Name2 As String
